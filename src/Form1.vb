@@ -56,7 +56,7 @@ Public Class Form1
             End If
             ' Each arriving chunk pushes the shared deadline two seconds out, so a reply still
             ' streaming in is not cut off by the 1.25 s wait in RS232Communicate.
-            g_dblDelay = Timer + 2
+            g_dblDelay = DateAndTime.Timer + 2
             strTemp = srlPort.ReadExisting
             gstrRxd = gstrRxd & strTemp
             ' Only an exact length match ends the wait; a reply longer than BytesToRead never sets
@@ -166,13 +166,13 @@ Public Class Form1
                 While srlPort.BytesToWrite <> 0 'wait for bytes to transmitt 
                 End While
 
-                g_dblDelay = Timer + 1.25
+                g_dblDelay = DateAndTime.Timer + 1.25
                 'Wait for response or Timeout
                 Do
                     ' Keeps the form painting while waiting; the reply itself is gathered by
                     ' srlPort_DataReceived on the serial port's thread.
                     Application.DoEvents()
-                Loop While (g_dblDelay >= Timer) And (blnReceived = False)
+                Loop While (g_dblDelay >= DateAndTime.Timer) And (blnReceived = False)
                 'Process the received data
                 If blnReceived = True And gstrRxd.Length = SerialConfig.BytesToRead Then
                     strString = gstrRxd
@@ -187,15 +187,15 @@ Public Class Form1
                         Exit For
                     Else 'Get ready for send your message again
 
-                        dblDelay = Timer + 0.1
-                        While dblDelay >= Timer
+                        dblDelay = DateAndTime.Timer + 0.1
+                        While dblDelay >= DateAndTime.Timer
                         End While
 
                     End If
                 Else
                     'could be a busy condition
-                    dblDelay = Timer + 0.1
-                    While dblDelay >= Timer
+                    dblDelay = DateAndTime.Timer + 0.1
+                    While dblDelay >= DateAndTime.Timer
                     End While
 
                     'if there is no response then throw an exception
@@ -718,8 +718,8 @@ Public Class Form1
                     bytCount = bytCount + 1
                 End If
 
-                dblDelay = Timer + 0.25
-                Do While Timer <= dblDelay
+                dblDelay = DateAndTime.Timer + 0.25
+                Do While DateAndTime.Timer <= dblDelay
                     Application.DoEvents()
                 Loop
             Loop While chkReadPosition.Checked
@@ -885,6 +885,7 @@ Public Class Form1
                 'get unit ID
 
                 Input(1, SerialConfig.UnitID)
+                txtUnitID.Text = SerialConfig.UnitID
                 'get velocity (in/min)
                 Input(1, txtVelocityInMin.Text)
                 'get velocity (hex)
