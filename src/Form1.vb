@@ -709,7 +709,7 @@ Public Class Form1
                     'convert each digit to hex
                     hexPosition = ""
                     For i = 0 To 3
-                        hexPosition = hexPosition & Hex(Asc(strResponse.Substring(i, 1)))
+                        hexPosition = hexPosition & Hex(Asc(strResponse.Substring(i, 1))).PadLeft(2, "0")
                     Next
 
                     txtActualPosition.Text = hexPosition.PadLeft(8, "0")
