@@ -2,13 +2,7 @@ Imports _700_55
 
 ''' <summary>Jobs 1-5, 7 and 11-14: the window, its settings and files, and SerialCom's checks.</summary>
 Public Class FormTests
-    Implements IDisposable
-
-    Private ReadOnly Form As Form1 = ShowForm()
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Form.Dispose()
-    End Sub
+    Inherits ShownForm
 
     Private ReadOnly Property Ini As String
         Get

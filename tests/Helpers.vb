@@ -31,6 +31,18 @@ Module Helpers
 
 End Module
 
+''' <summary>A test class that gets its own shown Form1, disposed after each test.</summary>
+Public MustInherit Class ShownForm
+    Implements IDisposable
+
+    Protected ReadOnly Form As Form1 = ShowForm()
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Form.Dispose()
+    End Sub
+
+End Class
+
 ''' <summary>
 ''' Answers every modal dialog that opens while it is in use, from a WinForms timer that runs inside
 ''' the modal loop: a file dialog gets fileName in its name box (the one that shows no filter) and its Save/Open button, any other is closed.

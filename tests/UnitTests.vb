@@ -2,13 +2,7 @@ Imports _700_55
 
 ''' <summary>Jobs 6, 8, 9 and 10: commands to the unit on the serial line, and the frames' CRC.</summary>
 Public Class UnitTests
-    Implements IDisposable
-
-    Private ReadOnly Form As Form1 = ShowForm()
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Form.Dispose()
-    End Sub
+    Inherits ShownForm
 
     Private Function ReadPosition() As String
         Form.btnReadPosition.PerformClick()
