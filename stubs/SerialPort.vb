@@ -15,15 +15,25 @@ Namespace Global.System.IO.Ports
 
         Private ReadOnly _Unit As New _700_55.Slim15RUnit
         Private ReadOnly _Received As New List(Of Byte)
+        Private _PortName As String = "COM1"
 
         Public Property BaudRate As Integer = 9600
-        Public Property PortName As String = "COM1"
         Public Property Encoding As Text.Encoding = Text.Encoding.ASCII
         Public Property ReceivedBytesThreshold As Integer = 1
         Public ReadOnly Property IsOpen As Boolean
         Public ReadOnly Property BytesToWrite As Integer = 0
 
         Public Event DataReceived(sender As Object, e As SerialDataReceivedEventArgs)
+
+        Public Property PortName As String
+            Get
+                Return _PortName
+            End Get
+            Set(value As String)
+                If _IsOpen Then Throw New InvalidOperationException("The port is open.")
+                _PortName = value
+            End Set
+        End Property
 
         Public Sub New(container As IContainer)
             container.Add(Me)

@@ -5,12 +5,19 @@ Public Class Slim15RUnit
 
     Public Const Address As Byte = &H99
 
+    ''' <summary>Frames the unit lets pass unanswered while busy, as a test sets it.</summary>
+    Public Shared BusyFrames As Integer
+
     Private _Position As Integer
     Private _Velocity As Integer
 
     ''' <summary>The reply to a frame, CRC included, or Nothing where the unit stays silent.</summary>
     Public Function Answer(frame As Byte()) As Byte()
         If frame.Length < 8 OrElse frame(0) <> Address Then Return Nothing
+        If BusyFrames > 0 Then
+            BusyFrames -= 1
+            Return Nothing
+        End If
         Dim crc As Integer = Crc16(frame, frame.Length - 2)
         If frame(frame.Length - 2) <> (crc And &HFF) OrElse frame(frame.Length - 1) <> (crc >> 8) Then Return Nothing
 

@@ -49,6 +49,8 @@ Public Class FormTests
 
     <Fact>
     Public Sub ClickedComPortIsCheckedSetAndSaved()
+        ' Also while the port is open, as during Monitor Position.
+        Form.srlPort.Open()
         Dim item As ToolStripMenuItem = ChoosePort()
         Assert.True(item.Checked)
         Assert.Equal(item.Text, Form.srlPort.PortName)

@@ -34,6 +34,7 @@ Public Class UnitTests
         Assert.Equal(Color.White, Form.txtVelocityHex.BackColor)
         Assert.Equal(Color.White, Form.txtPositionHex.BackColor)
         Assert.Equal("00001800", ReadPosition())
+        Assert.False(Form.srlPort.IsOpen)
         SendPosition("-1")
         Assert.Equal("FFFFF000", ReadPosition())
     End Sub
@@ -42,6 +43,8 @@ Public Class UnitTests
     Public Sub HomeZeroesThePosition()
         SendPosition("1.5")
         Form.txtVelocityInMin.Value = 12
+        ' The zero velocity gets its reply on the second attempt.
+        Slim15RUnit.BusyFrames = 1
         Form.btnHomeCommand.PerformClick()
         Assert.Equal("0800", Form.txtVelocityHex.Text)
         Assert.Equal("00000000", ReadPosition())
