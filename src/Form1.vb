@@ -56,7 +56,7 @@ Public Class Form1
             End If
             ' Each arriving chunk pushes the shared deadline two seconds out, so a reply still
             ' streaming in is not cut off by the 1.25 s wait in RS232Communicate.
-            g_dblDelay = DateAndTime.Timer + 2
+            g_dblDelay = (DateAndTime.Timer + 2) Mod 86400
             strTemp = srlPort.ReadExisting
             gstrRxd = gstrRxd & strTemp
             ' Only an exact length match ends the wait; a reply longer than BytesToRead never sets
@@ -107,8 +107,8 @@ Public Class Form1
 
     ''' <summary>
     ''' Sends SerialConfig.Txbytes with a CRC appended and waits for a reply of exactly BytesToRead
-    ''' characters. Returns what the final attempt received at that length, or an empty string;
-    ''' blnException reports a timed-out attempt or a thrown error.
+    ''' characters. Returns the final attempt's reply when its length and CRC are right, or an empty
+    ''' string; blnException reports a timed-out attempt that no good reply followed, or a thrown error.
     ''' </summary>
     Function RS232Communicate(ByVal SerialConfig As SerialConfig, ByRef blnException As Boolean) As String
 
@@ -166,7 +166,7 @@ Public Class Form1
                 While srlPort.BytesToWrite <> 0 'wait for bytes to transmitt 
                 End While
 
-                g_dblDelay = DateAndTime.Timer + 1.25
+                g_dblDelay = (DateAndTime.Timer + 1.25) Mod 86400
                 'Wait for response or Timeout
                 Do
                     ' Keeps the form painting while waiting; the reply itself is gathered by
@@ -183,18 +183,20 @@ Public Class Form1
                     strString = gstrRxd
                     'check the CRC
                     If strCRC = strString.Substring(strString.Length - 2, 2) Then
-
+                        ' A good reply clears a timeout of an earlier attempt.
+                        blnException = False
                         Exit For
                     Else 'Get ready for send your message again
+                        strString = ""
 
-                        dblDelay = DateAndTime.Timer + 0.1
+                        dblDelay = (DateAndTime.Timer + 0.1) Mod 86400
                         While dblDelay >= DateAndTime.Timer
                         End While
 
                     End If
                 Else
                     'could be a busy condition
-                    dblDelay = DateAndTime.Timer + 0.1
+                    dblDelay = (DateAndTime.Timer + 0.1) Mod 86400
                     While dblDelay >= DateAndTime.Timer
                     End While
 
@@ -203,7 +205,7 @@ Public Class Form1
                 End If
             Next
 
-            ' Shown when every attempt ran and the last one got no reply of the expected length.
+            ' Shown when every attempt ran and the last one got no good reply.
             If bytCounter > SerialConfig.Retrys AndAlso strString = "" Then
                 strResponse = "No data receive from Unit ID " & SerialConfig.UnitID & Environment.NewLine
                 strResponse = strResponse & "Verify COM Port and Unit ID then retry"
@@ -438,6 +440,8 @@ Public Class Form1
                         MessageBox.Show("unsuccessful", "unsuccessful", MessageBoxButtons.OK)
                         Exit Sub
                     End If
+                Else
+                    Exit Sub
                 End If
 
                 txtVelocityHex.BackColor = Color.White
@@ -591,6 +595,8 @@ Public Class Form1
                     MessageBox.Show("unsuccessful", "unsuccessful", MessageBoxButtons.OK)
                     Exit Sub
                 End If
+            Else
+                Exit Sub
             End If
             txtPositionHex.BackColor = Color.White
             txtPositionIn.BackColor = Color.White
@@ -700,8 +706,9 @@ Public Class Form1
                 ' The reply is 9 bytes: three leading bytes, the 4-byte position, then the CRC.
                 SerialConfig.BytesToRead = 9
                 strResponse = RS232Communicate(SerialConfig, blnException)
-                ' Exit Sub still runs Finally, which restores the button.
-                If blnException = True Then Exit Sub
+                ' A single read ends at a failure; while monitoring it counts below. Exit Sub still
+                ' runs Finally, which restores the button.
+                If blnException = True And chkReadPosition.Checked = False Then Exit Sub
 
 
                 If strResponse.Length = SerialConfig.BytesToRead Then 'got a return value
@@ -718,7 +725,7 @@ Public Class Form1
                     bytCount = bytCount + 1
                 End If
 
-                dblDelay = DateAndTime.Timer + 0.25
+                dblDelay = (DateAndTime.Timer + 0.25) Mod 86400
                 Do While DateAndTime.Timer <= dblDelay
                     Application.DoEvents()
                 Loop
@@ -733,6 +740,7 @@ Public Class Form1
             End If
             btnReadPosition.Enabled = True
             btnReadPosition.Text = "Read"
+            If srlPort.IsOpen Then srlPort.Close()
         End Try
 
     End Sub
@@ -815,6 +823,8 @@ Public Class Form1
 
                 newMenu = mnuCOM.DropDownItems(count)
                 newMenu.Checked = True
+                ' PortName cannot change while the port is open, as it is while Monitor Position polls.
+                If srlPort.IsOpen Then srlPort.Close()
                 srlPort.PortName = newMenu.Text
                 SerialConfig.Port = newMenu.Text
                 WriteINI()
