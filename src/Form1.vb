@@ -618,7 +618,7 @@ Public Class Form1
         If blnException = False Then SendPosition(blnException)
 
     End Sub
-    Private Sub txtVelocityCommand_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtVelocityHex.DoubleClick
+    Private Sub txtVelocityHex_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtVelocityHex.DoubleClick
 
         Dim blnException As Boolean = False
         SendVelocity(blnException)
@@ -750,7 +750,7 @@ Public Class Form1
         ReadPosition()
 
     End Sub
-    Public Sub DigitTextKeyPress1(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtPositionIn.KeyPress
+    Public Sub DecimalTextKeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtPositionIn.KeyPress
         Dim blnValidInput As Boolean = False
         Dim thisTextBox As TextBox = sender
         Dim chKey As Integer = Asc(e.KeyChar)
