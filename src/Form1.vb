@@ -248,8 +248,8 @@ Public Class Form1
             For Count = 0 To ports.Length - 1
 
                 newMenu = New ToolStripMenuItem
-                newMenu.Name = "mnu" & ports(Count).ToString()
-                newMenu.Text = ports(Count).ToString
+                newMenu.Name = "mnu" & ports(Count)
+                newMenu.Text = ports(Count)
                 Dim MenuNotExists As Boolean = True
                 For Port = 0 To mnuCOM.DropDownItems.Count - 1
                     If newMenu.Name = mnuCOM.DropDownItems(Port).Name Then MenuNotExists = False
@@ -492,7 +492,7 @@ Public Class Form1
             End If
 
 
-            txtVelocityHex.Text = Hex$(load_velocity).ToString.PadLeft(4, "0")
+            txtVelocityHex.Text = Hex$(load_velocity).PadLeft(4, "0")
             ' While loading or opening a file the hex is still recomputed, but nothing is saved or
             ' marked.
             If blnOpening = False Then
@@ -652,7 +652,7 @@ Public Class Form1
             Dim load_Position As Integer
 
             If txtPositionIn.Text = "" Then
-                txtPositionHex.Text = CStr("00000000")
+                txtPositionHex.Text = "00000000"
             Else
 
                 ' 1.5 in × 4096 = 6144, hex 00001800; -1 in gives -4096, shown as FFFFF000 in
@@ -661,7 +661,7 @@ Public Class Form1
                 ' unchanged.
                 load_Position = CDbl(txtPositionIn.Text) * 4096
 
-                txtPositionHex.Text = Hex$(load_Position).ToString.PadLeft(8, "0")
+                txtPositionHex.Text = Hex$(load_Position).PadLeft(8, "0")
 
                 If blnOpening = False Then
                     WriteINI()
