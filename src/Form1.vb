@@ -48,8 +48,6 @@ Public Class Form1
     End Sub
     Private Sub srlPort_DataReceived(sender As System.Object, e As System.IO.Ports.SerialDataReceivedEventArgs) Handles srlPort.DataReceived
         Try
-            Dim strTemp As String
-
             ' A command's Finally may already have closed the port when a late event arrives.
             If srlPort.IsOpen = False Then
                 Exit Sub
@@ -57,8 +55,7 @@ Public Class Form1
             ' Each arriving chunk pushes the shared deadline two seconds out, so a reply still
             ' streaming in is not cut off by the 1.25 s wait in RS232Communicate.
             g_dblDelay = (DateAndTime.Timer + 2) Mod 86400
-            strTemp = srlPort.ReadExisting
-            gstrRxd = gstrRxd & strTemp
+            gstrRxd = gstrRxd & srlPort.ReadExisting
             ' Only an exact length match ends the wait; a reply longer than BytesToRead never sets
             ' the flag and the exchange runs to timeout.
             If gstrRxd.Length = SerialConfig.BytesToRead Then
@@ -179,8 +176,6 @@ Public Class Form1
                     ' The CRC covers all but the last two characters, which hold the unit's CRC
                     ' low byte first.
                     strCRC = assembleCRC16(strString.Substring(0, strString.Length - 2))
-
-                    strString = gstrRxd
                     'check the CRC
                     If strCRC = strString.Substring(strString.Length - 2, 2) Then
                         ' A good reply clears a timeout of an earlier attempt.
@@ -413,7 +408,6 @@ Public Class Form1
             Dim strResponse As String
             bytHold = BitConverter.GetBytes(Int32.Parse(txtVelocityHex.Text, System.Globalization.NumberStyles.HexNumber))
 
-            Dim serialCom As New SerialCom
             blnException = False
             Data(0) = UnitID
             Data(1) = &H10
@@ -628,7 +622,6 @@ Public Class Form1
 
     Public Sub TextKeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtPositionIn.KeyPress
         Dim blnValidInput As Boolean = False
-        Dim thisTextBox As TextBox = sender
         Dim chKey As Integer = Asc(e.KeyChar)
 
         ' Digits, backspace, "." and "-" pass anywhere in the text; a misplaced "-" fails CDbl in
@@ -752,7 +745,6 @@ Public Class Form1
     End Sub
     Public Sub DecimalTextKeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtPositionIn.KeyPress
         Dim blnValidInput As Boolean = False
-        Dim thisTextBox As TextBox = sender
         Dim chKey As Integer = Asc(e.KeyChar)
 
         If chKey >= 48 And chKey <= 57 Then
@@ -771,7 +763,6 @@ Public Class Form1
     End Sub
     Public Sub DigitTextKeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtUnitID.KeyPress
         Dim blnValidInput As Boolean = False
-        Dim thisTextBox As TextBox = sender
         Dim chKey As Integer = Asc(e.KeyChar)
 
         ' Digits, uppercase A–F and backspace only; with MaxLength 2 a typed ID stays within
@@ -807,7 +798,6 @@ Public Class Form1
 
         Try
             Dim newMenu As New ToolStripMenuItem()
-            Dim newMAIN As New ToolStripMenuItem()
             Dim mnuItem As Integer
             Dim count As Integer = 0  'index of the mnu item that was clicked
 
