@@ -274,9 +274,9 @@ Public Class Form1
    Private Function FillSerialConfig() As SerialConfig 'populate the serial configuration for communication
 
         SerialConfig.SerialPort = srlPort
-        ' Must match the encoding set on srlPort from gstrEncoding, since frames are converted
-        ' from bytes to a string and back.
-        SerialConfig.Encoding = System.Text.Encoding.GetEncoding("Windows-1252")
+        ' The same encoding as srlPort's, since frames are converted from bytes to a string and
+        ' back.
+        SerialConfig.Encoding = System.Text.Encoding.GetEncoding(gstrEncoding)
 
         Return SerialConfig
 
